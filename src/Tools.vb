@@ -216,6 +216,7 @@ Public Class Tools
 
     Public Sub Print(ByVal str As String)
         Try
+            Console.WriteLine(str)
         Catch ex As Exception
             ShowError(ex)
         End Try
@@ -287,7 +288,7 @@ Public Class Tools
             Dim br As New System.IO.BinaryReader(FileStr)
             ' The bytes are compressed and then Base64-encoded, so BZ2Base64ToByte reverses this
             ' output.
-            Dim Bytes(FileStr.Length) As Byte
+            Dim Bytes(FileStr.Length - 1) As Byte
 
             br.Read(Bytes, 0, CInt(FileStr.Length))
             Dim byt As Byte() = DLGSoftW.BZip2.BzipStream.Compress(Bytes)
