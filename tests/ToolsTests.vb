@@ -37,8 +37,10 @@ Public Class ToolsTests
     End Sub
 
     <Fact> Sub FilePacksToExactlyItsBytes()
-        Dim path As String = IO.Path.GetTempFileName()
+        Dim path As String = ""
+        ' A fresh file each time: the method leaves its file open until the stream is collected.
         For Each data As Byte() In {New Byte() {}, New Byte() {&H61, &H62, &H63}}
+            path = IO.Path.GetTempFileName()
             IO.File.WriteAllBytes(path, data)
             Assert.Equal(data, t.BZ2Base64ToByte(t.ReadBinaryFileToBz2AndB64(path)))
         Next
