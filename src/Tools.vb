@@ -284,15 +284,15 @@ Public Class Tools
         ' Any failure, such as a missing file, a locked file or a length too large for CInt,
         ' returns "", the same value as for a failed read.
         Try
-            Dim FileStr As New System.IO.FileStream(szPathFile, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim br As New System.IO.BinaryReader(FileStr)
-            ' The bytes are compressed and then Base64-encoded, so BZ2Base64ToByte reverses this
-            ' output.
-            Dim Bytes(FileStr.Length - 1) As Byte
+            Using FileStr As New System.IO.FileStream(szPathFile, IO.FileMode.Open, IO.FileAccess.Read), br As New System.IO.BinaryReader(FileStr)
+                ' The bytes are compressed and then Base64-encoded, so BZ2Base64ToByte reverses this
+                ' output.
+                Dim Bytes(FileStr.Length - 1) As Byte
 
-            br.Read(Bytes, 0, CInt(FileStr.Length))
-            Dim byt As Byte() = DLGSoftW.BZip2.BzipStream.Compress(Bytes)
-            str = Convert.ToBase64String(byt)
+                br.Read(Bytes, 0, CInt(FileStr.Length))
+                Dim byt As Byte() = DLGSoftW.BZip2.BzipStream.Compress(Bytes)
+                str = Convert.ToBase64String(byt)
+            End Using
 
         Catch ex As Exception
             str = ""

@@ -37,10 +37,9 @@ Public Class ToolsTests
     End Sub
 
     <Fact> Sub FilePacksToExactlyItsBytes()
-        Dim path As String = ""
-        ' A fresh file each time: the method leaves its file open until the stream is collected.
+        ' The same file each time: the method closes it, so it can be written again at once.
+        Dim path As String = IO.Path.GetTempFileName()
         For Each data As Byte() In {New Byte() {}, New Byte() {&H61, &H62, &H63}}
-            path = IO.Path.GetTempFileName()
             IO.File.WriteAllBytes(path, data)
             Assert.Equal(data, t.BZ2Base64ToByte(t.ReadBinaryFileToBz2AndB64(path)))
         Next
