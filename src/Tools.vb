@@ -88,7 +88,6 @@ Public Class Tools
     'Funcion BZ2Base64ToByte()
     'Decodifica Base64() luego de Bz2 y obtenemos bytes
     Public Function BZ2Base64ToByte(ByVal Data As String) As Byte()
-        Dim encoding As New System.Text.UTF8Encoding
         Dim DStr As Byte()
         DStr = DLGSoftW.BZip2.BzipStream.Decompress(Convert.FromBase64String(Data))
         Return DStr
